@@ -116,7 +116,7 @@ Public Class CreateBridgeUtil
     End Set
   End Property
 
-  Public WriteOnly Property Spacing(Tablename As String) As Integer
+  Public WriteOnly Property SpacingTblName(Tablename As String) As Integer
     Set(ByVal index As Integer)
       Dim tempVal = GetDatabaseTableValue(Tablename, 0, index, 2)
       ' The current spacing is kept when the lookup gives nothing back.
@@ -202,7 +202,7 @@ Public Class CreateBridgeUtil
       Dim RoofCrossVect = vect.CrossProduct(CurrNormal)
 
       'Spacing
-      Dim SpacingArr = Array.ConvertAll(Of String, Double)(m_sSpacing.Split(","c, System.StringSplitOptions.None), New Converter(Of String, Double)(AddressOf System.Double.Parse))
+      Dim SpacingArr = Array.ConvertAll(Of String, Double)(m_sSpacing.Split({","c}, System.StringSplitOptions.None), New Converter(Of String, Double)(AddressOf System.Double.Parse))
       ' Reversing mirrors the rows about the run: "0.3, 0.5, 0.2" becomes 0.2, 0.5, 0.3, so rows
       ' fall at 0.2 and 0.7 of the length instead of 0.3 and 0.8.
       If SpacingMirrored = True Then Array.Reverse(SpacingArr)

@@ -340,6 +340,7 @@ Module modCommon
         Return ReturnValue
     End Function
 
+    <Runtime.CompilerServices.Extension()>
     Public Function GetPurlinAlignmentType(CurrentPurlin As AstSTEELAUTOMATIONLib.IStraightBeam) As Integer
         Dim Dm As Double = 0.0
         Dim DmL As Double = 0.0

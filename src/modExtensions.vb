@@ -4,6 +4,7 @@ Imports AstSTEELAUTOMATIONLib
 
 Module modExtensions
 
+    <Runtime.CompilerServices.Extension()>
     Public Function AsAcadPoint(ASPointI As AstSTEELAUTOMATIONLib.IPoint3d) As Autodesk.AutoCAD.Geometry.Point3d
         Return New Autodesk.AutoCAD.Geometry.Point3d(ASPointI.x, ASPointI.y, ASPointI.z)
 
@@ -132,7 +133,8 @@ Module modExtensions
     Public Function AdjustNames(ds As DataSet, CurrentJoint As AstSTEELAUTOMATIONLib.Joint, DepthType As Integer) As DataSet
         ' Input objects 0 and 1 are skipped; each pass pairs object BeamIndex+2 as start with
         ' BeamIndex+3 as end. With 6 input objects there are indices 0 to 3: index 0 uses
-        ' Def_Types row 0, index 1 uses row 2, index 2 uses row 1, and index 3 writes nothing.
+        ' Def_Types row 0 (first), index 1 row 1 (middle), index 2 row 2 (last), and index 3
+        ' writes nothing.
         ' CreatedNames needs a row for each index that is written. The DataSet is changed in place
         ' and the same instance is returned.
         Dim TestInputEndsCount As Integer = CurrentJoint.InputObjects.Count - 2 'Starts from the first haunch
@@ -151,15 +153,6 @@ Module modExtensions
                     ds.Tables("CreatedNames").Rows(BeamIndex).Item("StartSize") = CurrentStartBeam.getProfType.getDSTVValues.H1.ToString.ToBeamTypeString(DepthType)
                     ds.Tables("CreatedNames").Rows(BeamIndex).Item("EndSize") = CurrentEndBeam.getProfType.getDSTVValues.H1.ToString.ToBeamTypeString(DepthType)
                 Case TestInputEndsCount - 2
-                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("BridgeType") = modCommon.GetSubDSTableValue(ds.Tables("BridgeType"), ds.Tables("Def_Types").Rows(1).Item(1), "PTypeKey", "PType")
-                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("StartType") = modCommon.GetSubDSTableValue(ds.Tables("StartType"), ds.Tables("Def_Types").Rows(1).Item(2), "StartConsKey", "StartCons")
-                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("EndType") = modCommon.GetSubDSTableValue(ds.Tables("EndType"), ds.Tables("Def_Types").Rows(1).Item(3), "EndConsKey", "EndCons")
-                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("CrSectionClass") = modCommon.GetSubDSTableValue(ds.Tables("BridgeType"), ds.Tables("Def_Types").Rows(1).Item(1), "PTypeKey", "PSectionClass")
-                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("CrSectionSize") = modCommon.GetSubDSTableValue(ds.Tables("BridgeType"), ds.Tables("Def_Types").Rows(1).Item(1), "PTypeKey", "PSectionSize")
-                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("StartSize") = CurrentStartBeam.getProfType.getDSTVValues.H1.ToString.ToBeamTypeString(DepthType)
-                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("EndSize") = CurrentEndBeam.getProfType.getDSTVValues.H1.ToString.ToBeamTypeString(DepthType)
-                Case TestInputEndsCount - 1
-                Case Else
                     ds.Tables("CreatedNames").Rows(BeamIndex).Item("BridgeType") = modCommon.GetSubDSTableValue(ds.Tables("BridgeType"), ds.Tables("Def_Types").Rows(2).Item(1), "PTypeKey", "PType")
                     ds.Tables("CreatedNames").Rows(BeamIndex).Item("StartType") = modCommon.GetSubDSTableValue(ds.Tables("StartType"), ds.Tables("Def_Types").Rows(2).Item(2), "StartConsKey", "StartCons")
                     ds.Tables("CreatedNames").Rows(BeamIndex).Item("EndType") = modCommon.GetSubDSTableValue(ds.Tables("EndType"), ds.Tables("Def_Types").Rows(2).Item(3), "EndConsKey", "EndCons")
@@ -167,11 +160,21 @@ Module modExtensions
                     ds.Tables("CreatedNames").Rows(BeamIndex).Item("CrSectionSize") = modCommon.GetSubDSTableValue(ds.Tables("BridgeType"), ds.Tables("Def_Types").Rows(2).Item(1), "PTypeKey", "PSectionSize")
                     ds.Tables("CreatedNames").Rows(BeamIndex).Item("StartSize") = CurrentStartBeam.getProfType.getDSTVValues.H1.ToString.ToBeamTypeString(DepthType)
                     ds.Tables("CreatedNames").Rows(BeamIndex).Item("EndSize") = CurrentEndBeam.getProfType.getDSTVValues.H1.ToString.ToBeamTypeString(DepthType)
+                Case TestInputEndsCount - 1
+                Case Else
+                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("BridgeType") = modCommon.GetSubDSTableValue(ds.Tables("BridgeType"), ds.Tables("Def_Types").Rows(1).Item(1), "PTypeKey", "PType")
+                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("StartType") = modCommon.GetSubDSTableValue(ds.Tables("StartType"), ds.Tables("Def_Types").Rows(1).Item(2), "StartConsKey", "StartCons")
+                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("EndType") = modCommon.GetSubDSTableValue(ds.Tables("EndType"), ds.Tables("Def_Types").Rows(1).Item(3), "EndConsKey", "EndCons")
+                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("CrSectionClass") = modCommon.GetSubDSTableValue(ds.Tables("BridgeType"), ds.Tables("Def_Types").Rows(1).Item(1), "PTypeKey", "PSectionClass")
+                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("CrSectionSize") = modCommon.GetSubDSTableValue(ds.Tables("BridgeType"), ds.Tables("Def_Types").Rows(1).Item(1), "PTypeKey", "PSectionSize")
+                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("StartSize") = CurrentStartBeam.getProfType.getDSTVValues.H1.ToString.ToBeamTypeString(DepthType)
+                    ds.Tables("CreatedNames").Rows(BeamIndex).Item("EndSize") = CurrentEndBeam.getProfType.getDSTVValues.H1.ToString.ToBeamTypeString(DepthType)
             End Select
         Next
         Return ds
     End Function
 
+    <Runtime.CompilerServices.Extension()>
     Public Function GetPointInDirection(OriginPoint As AstSTEELAUTOMATIONLib.IPoint3d, Direction As AstSTEELAUTOMATIONLib.IVector3d, Distance As Double) As AstSTEELAUTOMATIONLib.IPoint3d
         Dim NewPoint As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3d
         NewPoint.setFrom(OriginPoint)
