@@ -86,7 +86,7 @@ Partial Public Class GaldaVan
 
     ''' <summary>
     ''' Highlights the created straight beams of grid row BridgeRowIndex (zero-based) using color
-    ''' index 7. A beam matches when its JointTransfer id ends with the one-based row number.
+    ''' index 7. A beam matches when its JointTransfer id ends with a dash and the one-based row number.
     ''' </summary>
     Public Sub SetColor(BridgeRowIndex As Integer)
 
@@ -102,9 +102,8 @@ Partial Public Class GaldaVan
                 Dim x As IAstObject = m_Joint.CreatedObjects(index)
 
                 If TypeOf x Is IStraightBeam Then
-                    ' EndsWith also matches longer numbers. For example, row 0 tests "1", which
-                    ' also matches an id ending in "11".
-                    If CType(x, IStraightBeam).JointTransfer.Id.EndsWith((BridgeRowIndex + 1).ToString) = True Then
+                    ' The dash keeps row 0 ("-1") from also matching an id ending in "-11".
+                    If CType(x, IStraightBeam).JointTransfer.Id.EndsWith("-" & (BridgeRowIndex + 1).ToString) = True Then
 
 
                         ' The original color is captured only once. Every beam that is

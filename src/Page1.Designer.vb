@@ -37,6 +37,7 @@ Partial Class Page1
         Me.AxAstCTC_Vendor.Location = New System.Drawing.Point(12, 12)
         Me.AxAstCTC_Vendor.Name = "AxAstCTC_Vendor"
         Me.AxAstCTC_Vendor.OcxState = CType(resources.GetObject("AxAstCTC_Vendor.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.AxAstCTC_Vendor.tableName = "AstorRules.RULE_GaldaVan_Vendors"
         Me.AxAstCTC_Vendor.Size = New System.Drawing.Size(346, 35)
         Me.AxAstCTC_Vendor.TabIndex = 0
         '
@@ -45,6 +46,7 @@ Partial Class Page1
         Me.AxAstCTC_Layout.Location = New System.Drawing.Point(12, 90)
         Me.AxAstCTC_Layout.Name = "AxAstCTC_Layout"
         Me.AxAstCTC_Layout.OcxState = CType(resources.GetObject("AxAstCTC_Layout.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.AxAstCTC_Layout.tableName = "AstorRules.RULE_GaldaVan_Layout"
         Me.AxAstCTC_Layout.Size = New System.Drawing.Size(346, 31)
         Me.AxAstCTC_Layout.TabIndex = 2
         '
@@ -61,6 +63,7 @@ Partial Class Page1
         Me.AxAstChkPurlinLow.Location = New System.Drawing.Point(12, 127)
         Me.AxAstChkPurlinLow.Name = "AxAstChkPurlinLow"
         Me.AxAstChkPurlinLow.OcxState = CType(resources.GetObject("AxAstChkPurlinLow.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.AxAstChkPurlinLow.Caption = "Spacing from the low purlin"
         Me.AxAstChkPurlinLow.Size = New System.Drawing.Size(346, 28)
         Me.AxAstChkPurlinLow.TabIndex = 3
         '
@@ -77,6 +80,7 @@ Partial Class Page1
         Me.AxAstChkMirrorSpacing.Location = New System.Drawing.Point(12, 161)
         Me.AxAstChkMirrorSpacing.Name = "AxAstChkMirrorSpacing"
         Me.AxAstChkMirrorSpacing.OcxState = CType(resources.GetObject("AxAstChkMirrorSpacing.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.AxAstChkMirrorSpacing.Caption = "Mirror spacing"
         Me.AxAstChkMirrorSpacing.Size = New System.Drawing.Size(346, 30)
         Me.AxAstChkMirrorSpacing.TabIndex = 4
         '
@@ -85,6 +89,7 @@ Partial Class Page1
         Me.AxAstChkAllowAltHoles.Location = New System.Drawing.Point(12, 197)
         Me.AxAstChkAllowAltHoles.Name = "AxAstChkAllowAltHoles"
         Me.AxAstChkAllowAltHoles.OcxState = CType(resources.GetObject("AxAstChkAllowAltHoles.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.AxAstChkAllowAltHoles.Caption = "Alternative hole spacing"
         Me.AxAstChkAllowAltHoles.Size = New System.Drawing.Size(346, 25)
         Me.AxAstChkAllowAltHoles.TabIndex = 5
         '

@@ -81,7 +81,6 @@ Public Class Page1
             ' Several rule fields change between suspend and resume, followed by a single save and
             ' rebuild.
             m_CurRule.SuspendDataGridView()
-            m_CurRule.IVendor = AxAstCTC_Vendor.longKey
 
             Dim vDepth As Object = GetDatabaseTableValue(AxAstCTC_Vendor.tableName,
                                                          0, AxAstCTC_Vendor.longKey, 4)
@@ -91,6 +90,8 @@ Public Class Page1
                 m_CurRule.m_iPurlinDepthType = iDepth
             End If
             vDepth = Nothing
+            ' The vendor setter rebuilds the bridge names with the depth type, so it comes after it.
+            m_CurRule.IVendor = AxAstCTC_Vendor.longKey
             Dim vSpacingTable As Object = GetDatabaseTableValue(AxAstCTC_Vendor.tableName,
                                                          0, AxAstCTC_Vendor.longKey, 2)
             If vSpacingTable <> Nothing Then

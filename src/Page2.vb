@@ -116,10 +116,11 @@ Partial Public Class Page2
         End Get
     End Property
 
-    Private Sub dgvBridgeNames_DataBindingComplete(sender As Object, e As System.Windows.Forms.DataGridViewBindingCompleteEventArgs) Handles dgvBridgeNames.DataBindingComplete
+    Private Sub dgvBridgeNames_DataBindingComplete(sender As Object, e As System.EventArgs) Handles dgvBridgeNames.DataBindingComplete, dgvBridgeNames.CellValueChanged
         If mDisableUpdate Then Exit Sub
         ' Outside a rebind, each binding pass saves the rule and rebuilds the driven
-        ' construction.
+        ' construction. So does each committed cell value, for a grid (Mono's) that ends no
+        ' binding pass after an edit.
         CType(m_CurRule.Joint, IJoint).SaveData(m_CurRule)
         CType(m_CurRule.Joint, IJoint).UpdateDrivenConstruction()
     End Sub

@@ -11,13 +11,17 @@ Public Class Roof
     Public ReadOnly Joint As New Joint With {.Output = New StringWriter}
     Public ReadOnly Rule As New GaldaVan.GaldaVan.GaldaVan
 
-    Public Sub New(Optional p2Size As String = "C200-15")
+    ''' <summary>Purlins past P4 are Z200-15, 1500 apart up the slope.</summary>
+    Public Sub New(Optional p2Size As String = "C200-15", Optional purlinCount As Integer = 4)
         Beams.Add(Beam("L1", "UB305x165x40", 303, 165, 0, 0, 0, 6000))
         Beams.Add(Beam("R1", "UB305x165x40", 303, 165, 6000, 0, 6500, 6000))
         Beams.Add(Beam("P3", "Z250-20", 250, 75, -300, 3500, 6900, 3500))
         Beams.Add(Beam("P1", "Z200-15", 200, 65, -300, 500, 6900, 500))
         Beams.Add(Beam("P4", "Z200-15", 200, 65, -300, 5000, 6900, 5000))
         Beams.Add(Beam("P2", p2Size, 200, 65, -300, 2000, 6900, 2000))
+        For k As Integer = 5 To purlinCount
+            Beams.Add(Beam("P" & k, "Z200-15", 200, 65, -300, 1500 * k - 1000, 6900, 1500 * k - 1000))
+        Next
         Rule.Joint = Joint
     End Sub
 

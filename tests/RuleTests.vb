@@ -33,8 +33,8 @@ Public Class RuleTests
         Assert.Equal(2, roof.Rule.m_iPurlinDepthType)
         Assert.Equal("RULE_GaldaVan_Spacing_A", roof.Rule.m_sSpacingTableName)
         Assert.True(roof.Rule.m_bFromLowPurlin)
-        Assert.Equal({"BL", "BS", "BH"}, Column(roof.Names, "BridgeType"))
-        Assert.Equal({"BC", "BC", "WP"}, Column(roof.Names, "StartType"))
+        Assert.Equal({"Light", "Standard", "Heavy"}, Column(roof.Names, "BridgeType"))
+        Assert.Equal({"Cleat", "Cleat", "Plate"}, Column(roof.Names, "StartType"))
         Assert.Equal({"20", "20", "25"}, Column(roof.Names, "StartSize"))
         Assert.Equal({"20", "25", "20"}, Column(roof.Names, "EndSize"))
     End Sub
@@ -64,7 +64,7 @@ Public Class RuleTests
         Assert.True(roof.Joint.CreationStatus)
         Assert.Equal({"BRIDGING#1-1", "BRIDGING#1-2", "BRIDGING#1-3", "BRIDGING#2-1", "BRIDGING#2-2", "BRIDGING#2-3"}, beams.Select(Function(b) b.JointTransfer.Id))
         Assert.Equal({"C100-12", "C150-15", "C200-20"}, beams.Take(3).Select(Function(b) b.ProfileSize))
-        Assert.Equal({"20-BL-20", "20-BS-25", "WP/25-BH-BC/20"}, beams.Take(3).Select(Function(b) b.ItemNumber))
+        Assert.Equal({"20-Light-20", "20-Standard-25", "Plate/25-Heavy-Cleat/20"}, beams.Take(3).Select(Function(b) b.ItemNumber))
         Assert.All(beams, Sub(b) Assert.Equal("Bridging", b.Role))
         ' Centre to centre: from the upper face of P1 (Z up), the lower face of P2 (C down) and of
         ' P3 (not aligned), each shortened back to the face that the purlin's shape gives.
@@ -177,7 +177,7 @@ Public Class RuleTests
             .m_dRightOffset = -20
             .m_sNameDisplay = "BridgeType[1]"
         End With
-        roof.Names.Rows(0)("BridgeType") = "BH"
+        roof.Names.Rows(0)("BridgeType") = "Heavy"
         Dim saved As New Filer
 
         roof.Rule.OutField(saved)
@@ -206,7 +206,7 @@ Public Class RuleTests
 
         Assert.Equal({"200", "200", "250"}, Column(roof.Names, "StartSize"))
         Assert.Equal({"200", "250", "200"}, Column(roof.Names, "EndSize"))
-        Assert.Equal({"BL", "BS", "BH"}, Column(roof.Names, "BridgeType"))
+        Assert.Equal({"Light", "Standard", "Heavy"}, Column(roof.Names, "BridgeType"))
         Assert.Equal({"C100-12", "C150-15", "C200-20"}, Column(roof.Names, "CrSectionSize"))
     End Sub
 

@@ -130,6 +130,7 @@ Module Program
         window.Controls.Add(tabs)
         AddHandler window.FormClosed, Sub() rule.FreeUserPages()
         Application.Run(window)
+        PrintCreated(rule.Joint)
     End Sub
 
 End Module
