@@ -174,10 +174,6 @@ Namespace AstSTEELAUTOMATIONLib
 
     Public Class Role
         Implements IRole
-        Public ReadOnly Name As String
-        Public Sub New(name As String)
-            Me.Name = name
-        End Sub
     End Class
 
     Public Interface IAstColor
@@ -379,7 +375,7 @@ Namespace AstSTEELAUTOMATIONLib
         End Sub
 
         Public Function CreateHolePattern(role As IRole, holeType As eHoleType, arranger As ePatternArranger, diameter As Double, refEnd As eBeamEnd, holeCS As ICS3d) As Hole Implements IStraightBeam.CreateHolePattern
-            Return New Hole(Me, holeType, diameter, holeCS)
+            Return New Hole(Me, diameter, holeCS)
         End Function
 
         Public Function addBeamShortening(beamEnd As eBeamEnd, plane As IPlane) As IBeamShortening Implements IStraightBeam.addBeamShortening
@@ -474,7 +470,6 @@ Namespace AstSTEELAUTOMATIONLib
         Implements IAstObject
 
         Public ReadOnly Beam As StraightBeam
-        Public ReadOnly HoleType As eHoleType
         Public ReadOnly Diameter As Double
         Public ReadOnly Origin As IPoint3d
         Public SlotLength As Double
@@ -482,9 +477,8 @@ Namespace AstSTEELAUTOMATIONLib
         Public Nx, Ny As Integer
         Public JointTransfer As IJointTransfer
 
-        Public Sub New(beam As StraightBeam, holeType As eHoleType, diameter As Double, holeCS As ICS3d)
+        Public Sub New(beam As StraightBeam, diameter As Double, holeCS As ICS3d)
             Me.Beam = beam
-            Me.HoleType = holeType
             Me.Diameter = diameter
             Origin = Point3d.Make(holeCS.Origin.x, holeCS.Origin.y, holeCS.Origin.z)
         End Sub
@@ -627,7 +621,7 @@ Namespace AstSTEELAUTOMATIONLib
         End Function
 
         Public Function CreateRole(name As String) As IRole
-            Return New Role(name)
+            Return New Role
         End Function
 
         Public Function CreateJointTransfer(name As String) As IJointTransfer
