@@ -300,11 +300,8 @@ Namespace AstSTEELAUTOMATIONLib
             m_End.setFrom(endPoint)
             m_X.setFrom(m_End.Subtract(m_Start))
             m_X.Normalize()
-            m_Z.setFrom(zDirection)
-            Dim along As IVector3d = New Vector3d
-            along.setFrom(m_X)
-            along.Multiply(-Vector3d.Dot(m_Z, m_X))
-            m_Z.setFrom(Vector3d.Make(m_Z.x + along.x, m_Z.y + along.y, m_Z.z + along.z))
+            Dim along As Double = Vector3d.Dot(zDirection, m_X)
+            m_Z.setFrom(Vector3d.Make(zDirection.x - along * m_X.x, zDirection.y - along * m_X.y, zDirection.z - along * m_X.z))
             m_Z.Normalize()
             m_Y = m_Z.CrossProduct(m_X)
             Color = New AstColor
