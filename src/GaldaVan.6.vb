@@ -34,8 +34,8 @@ Partial Public Class GaldaVan
             m_bUseAlternativeSpacing = Convert.ToBoolean(Convert.ToInt32(pTable.GetAt(11)))
             m_dLeftOffset = Convert.ToDouble(pTable.GetAt(12))
             m_dRightOffset = Convert.ToDouble(pTable.GetAt(13))
-            ' Only this branch sets the girt foot level. Neither branch changes m_bIncGirtFoot.
-            m_dGirtFootZLevel = Convert.ToDouble(pTable.GetAt(14))
+            ' The girt foot level that Query asked for stands. Neither branch changes m_bIncGirtFoot.
+            If Not m_bIncGirtFoot Then m_dGirtFootZLevel = Convert.ToDouble(pTable.GetAt(14))
         Else
             'get the Odbc Utils interface
             Dim mODBCUtil As DSCODBCCOMLib.IOdbcUtils = New DSCODBCCOMLib.OdbcUtils

@@ -145,7 +145,7 @@ Public Class RuleTests
     Public Sub CreateObjects_GirtFoot_AddsABridgeFromTheGirtFootLevelToTheFirstPurlin()
         Dim roof As Roof = New Roof().Insert("L1", "R1", "P2 P1 P3", "y", "y", "y", "0 0 2500")
         Assert.True(roof.Rule.m_bIncGirtFoot)
-        Dim level As Double = roof.Rule.m_dGirtFootZLevel
+        Const level As Double = 2500
 
         Dim beams As List(Of StraightBeam) = roof.Create()
 
