@@ -102,6 +102,7 @@ Public Class Page1
                 ' The old spacing index belonged to the previous vendor's table, so selection
                 ' restarts at key 0.
                 AxAstCTC_Spacing.longKey = 0
+                m_CurRule.m_iSpacingIndex = 0
             End If
             vSpacingTable = Nothing
 
@@ -136,7 +137,8 @@ Public Class Page1
 
         If AxAstCTC_Spacing.longKey <> m_CurRule.m_iSpacingIndex Then
             m_CurRule.m_iSpacingIndex = AxAstCTC_Spacing.longKey
-            m_CurRule.m_sSpacingTableName = AxAstCTC_Spacing.tableName
+            ' The control holds the DSN-qualified name; the rule stores the bare name.
+            m_CurRule.m_sSpacingTableName = AxAstCTC_Spacing.tableName.Substring(AxAstCTC_Spacing.tableName.IndexOf("."c) + 1)
             curJoint.SaveData(m_CurRule)
             curJoint.UpdateDrivenConstruction()
         End If

@@ -11,7 +11,11 @@ Module modCommon
         Dim SearchTableResult As Integer = odbcDatabaseTable.Search()
         ' Unlike GetTableValues, no match returns Nothing instead of throwing, and only the first
         ' match is read.
-        If -1 <> SearchTableResult Then Value = odbcDatabaseTable.GetAt(ReturnColumnIndex)
+        If -1 <> SearchTableResult Then
+            ' As in GetTableValues, the cursor is moved to the found key before GetAt reads from it.
+            odbcDatabaseTable.SetCurrentKey(SearchTableResult)
+            Value = odbcDatabaseTable.GetAt(ReturnColumnIndex)
+        End If
         Return Value
     End Function
 

@@ -132,13 +132,13 @@ Module modExtensions
     <Runtime.CompilerServices.Extension()>
     Public Function AdjustNames(ds As DataSet, CurrentJoint As AstSTEELAUTOMATIONLib.Joint, DepthType As Integer) As DataSet
         ' Input objects 0 and 1 are skipped; each pass pairs object BeamIndex+2 as start with
-        ' BeamIndex+3 as end. With 6 input objects there are indices 0 to 3: index 0 uses
-        ' Def_Types row 0 (first), index 1 row 1 (middle), index 2 row 2 (last), and index 3
-        ' writes nothing.
+        ' BeamIndex+3 as end, so the last index pairs the last two input objects. With 6 input
+        ' objects there are indices 0 to 2: index 0 uses Def_Types row 0 (first), index 1 row 1
+        ' (middle) and index 2 row 2 (last).
         ' CreatedNames needs a row for each index that is written. The DataSet is changed in place
         ' and the same instance is returned.
         Dim TestInputEndsCount As Integer = CurrentJoint.InputObjects.Count - 2 'Starts from the first haunch
-        For BeamIndex As Integer = 0 To TestInputEndsCount - 1
+        For BeamIndex As Integer = 0 To TestInputEndsCount - 2
             Dim CurrentStartBeam As AstSTEELAUTOMATIONLib.IStraightBeam = CurrentJoint.InputObjects(BeamIndex + 2)
             Dim CurrentEndBeam As AstSTEELAUTOMATIONLib.IStraightBeam = CurrentJoint.InputObjects(BeamIndex + 3)
             ' Cases are tried in order, so with exactly 4 input objects index 0 matches both Case

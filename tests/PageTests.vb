@@ -17,15 +17,21 @@ Public Class PageTests
     End Function
 
     <Fact>
-    Public Sub Page1_VendorPick_ReachesTheRule_AndRebuildsTheJoint()
+    Public Sub Page1_SpacingAndVendorPicks_ReachTheRule_AndRebuildTheJoint()
         Dim roof As Roof = New Roof().InsertAll()
         Dim pages As List(Of Form) = Open(roof)
+
+        Dim spacings As ComboBox = Find(Of AxASTCONTROLSLib.AxAstComboTableControl)(pages(0), "AxAstCTC_Spacing").Controls.OfType(Of ComboBox).Single
+        spacings.SelectedIndex = 2
+        Assert.Equal(2, roof.Rule.m_iSpacingIndex)
+        Assert.Equal("RULE_GaldaVan_Spacing_A", roof.Rule.m_sSpacingTableName)
 
         Dim vendors As ComboBox = Find(Of AxASTCONTROLSLib.AxAstComboTableControl)(pages(0), "AxAstCTC_Vendor").Controls.OfType(Of ComboBox).Single
         Assert.Equal({"Vendor A", "Vendor B"}, vendors.Items.Cast(Of String))
         vendors.SelectedIndex = 1
 
         Assert.Equal(1, roof.Rule.m_iVendor)
+        Assert.Equal(0, roof.Rule.m_iSpacingIndex)
         Assert.Equal("RULE_GaldaVan_Spacing_B", roof.Rule.m_sSpacingTableName)
         Dim beams As List(Of StraightBeam) = roof.CreatedBeams()
         Assert.Equal({"L75x75x6", "SHS50x3", "L75x75x6"}, beams.Select(Function(b) b.ProfileSize))
