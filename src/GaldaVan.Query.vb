@@ -30,7 +30,7 @@ Partial Public Class GaldaVan
 
         pOdbcUtils = New DSCODBCCOMLib.OdbcUtils
 
-        pAstUI.GetClassFilter.AppendAcceptedClass(CType(203, eClassType))
+        pAstUI.GetClassFilter.AppendAcceptedClass(eClassType.eClassBeam)
 
         Dim pObjs As AstSTEELAUTOMATIONLib.AstObjectsArr = m_Joint.CreateObjectsArray
 
