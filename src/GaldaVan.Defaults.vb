@@ -22,11 +22,9 @@ Partial Public Class GaldaVan
 
             'get Spacing Table name based on vendor id
             Dim spacingname As Object = GetDatabaseTableValue("RULE_GaldaVan_Vendors", 0, m_iVendor, 2)
-            Dim sSpacingName As String
             ' The spacing table name keeps its previous value when the vendor table has no entry.
             If (spacingname <> Nothing) Then
-                sSpacingName = DirectCast(spacingname, String)
-                m_sSpacingTableName = sSpacingName
+                m_sSpacingTableName = DirectCast(spacingname, String)
             End If
             m_iSpacingIndex = Convert.ToInt32(pTable.GetAt(8))
             m_bFromLowPurlin = Convert.ToBoolean(Convert.ToInt32(pTable.GetAt(9)))
@@ -37,8 +35,6 @@ Partial Public Class GaldaVan
             ' The girt foot level that Query asked for stands. Neither branch changes m_bIncGirtFoot.
             If Not m_bIncGirtFoot Then m_dGirtFootZLevel = Convert.ToDouble(pTable.GetAt(14))
         Else
-            'get the Odbc Utils interface
-            Dim mODBCUtil As DSCODBCCOMLib.IOdbcUtils = New DSCODBCCOMLib.OdbcUtils
             m_iPurlinDepthType = 2
             m_iLayout = 0
             IVendor = 0
@@ -46,10 +42,8 @@ Partial Public Class GaldaVan
 
             'get Spacing Table name based on vendor id
             Dim spacingname As Object = GetDatabaseTableValue("RULE_GaldaVan_Vendors", 0, m_iVendor, 2)
-            Dim sSpacingName As String
             If (spacingname <> Nothing) Then
-                sSpacingName = DirectCast(spacingname, String)
-                m_sSpacingTableName = sSpacingName
+                m_sSpacingTableName = DirectCast(spacingname, String)
 
             End If
             m_iSpacingIndex = 0

@@ -86,8 +86,7 @@ Public Class Page1
                                                          0, AxAstCTC_Vendor.longKey, 4)
             ' When the vendor row has no depth value, the previous depth type is kept.
             If vDepth <> Nothing Then
-                Dim iDepth As Integer = CInt(vDepth)
-                m_CurRule.m_iPurlinDepthType = iDepth
+                m_CurRule.m_iPurlinDepthType = CInt(vDepth)
             End If
             vDepth = Nothing
             ' The vendor setter rebuilds the bridge names with the depth type, so it comes after it.
@@ -109,8 +108,7 @@ Public Class Page1
             Dim vNameDisplay As Object = GetDatabaseTableValue(AxAstCTC_Vendor.tableName,
                                                          0, AxAstCTC_Vendor.longKey, 3)
             If vNameDisplay <> Nothing Then
-                Dim sName As String = CType(vNameDisplay, String)
-                m_CurRule.m_sNameDisplay = sName
+                m_CurRule.m_sNameDisplay = CType(vNameDisplay, String)
             End If
             m_CurRule.ResumeDataGridView()
             curJoint.SaveData(m_CurRule)

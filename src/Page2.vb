@@ -121,8 +121,8 @@ Partial Public Class Page2
         ' Outside a rebind, each binding pass saves the rule and rebuilds the driven
         ' construction. So does each committed cell value, for a grid (Mono's) that ends no
         ' binding pass after an edit.
-        CType(m_CurRule.Joint, IJoint).SaveData(m_CurRule)
-        CType(m_CurRule.Joint, IJoint).UpdateDrivenConstruction()
+        m_CurRule.Joint.SaveData(m_CurRule)
+        m_CurRule.Joint.UpdateDrivenConstruction()
     End Sub
     Private Sub dgvBridgeNames_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvBridgeNames.SelectionChanged
         If mDisableUpdate Then Exit Sub

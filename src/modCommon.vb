@@ -167,7 +167,7 @@ Module modCommon
                       3,
                       New Integer() {0, 1, 2, 4, 5, 6},
                       Current_DS.Tables("BridgeType"),
-                      IIf(Current_DS.Tables("BridgeType").Rows.Count > 0, True, False)) = False Then
+                      Current_DS.Tables("BridgeType").Rows.Count > 0) = False Then
             'The request Name Table is empty Add a single blank record This will be the first record
             Current_DS.Tables.Add("BridgeType").Rows.Add(AddEmptyRow(Current_DS.Tables.Add("BridgeType"), "No Bridge Types"))
         End If
@@ -177,7 +177,7 @@ Module modCommon
                       3,
                       New Integer() {0, 1, 2},
                       Current_DS.Tables("EndType"),
-                      IIf(Current_DS.Tables("EndType").Rows.Count > 0, True, False)) = False Then
+                      Current_DS.Tables("EndType").Rows.Count > 0) = False Then
             'The request Name Table is empty Add a single blank record This will be the first record
             Current_DS.Tables.Add("EndType").Rows.Add(AddEmptyRow(Current_DS.Tables.Add("EndType"), "No End Cons"))
         End If
@@ -280,9 +280,9 @@ Module modCommon
         Next
 
         'After Names have been entered add the Bottom girt Start Name
-        If CInt(GirtFootBuild) Then
-            ' CInt(True) is -1, so any True takes this branch. Row 1 is the second bridge, so at
-            ' least two bridge rows (three beams) are needed or Rows(1) throws.
+        If GirtFootBuild Then
+            ' Row 1 is the second bridge, so at least two bridge rows (three beams) are needed or
+            ' Rows(1) throws.
             Dim CurrentBTMGirtStartNM As DataRow = Current_DS.Tables("CreatedNames").Rows(1)
             'Clone the row
             Dim BTMGirtStartNM As DataRow = Current_DS.Tables("CreatedNames").NewRow
@@ -313,7 +313,7 @@ Module modCommon
 
 
         If Not IsNothing(SearchResult) Then
-            returnString = If(SearchResult IsNot Nothing, SearchResult(ReturnColumn), String.Empty)
+            returnString = SearchResult(ReturnColumn)
         End If
 
         Return returnString
@@ -370,10 +370,8 @@ Module modCommon
                                                ByRef ShapeAlignmentX As Integer,
                                                UseAlternative As Boolean) As Boolean
 
-        Dim ReturnValue As Boolean = True
         Dim ProfSizeWithType As String = ""
         Dim Profile As String = ""
-        Dim ExitLoop As Boolean = False
         Dim recordLoadedFromRuleTable As Boolean = False
 
         Dim HoleInformation As New DataTable("HoleInformation")
