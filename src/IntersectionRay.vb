@@ -9,12 +9,12 @@ Public Class IntersectionRay
  Private m_eResolution As eBodyContext = eBodyContext.eModelResolution
  Private m_HitPoints As IPoint3dArray
  Public Sub New(IntBody As IBeam, MinVectorDistance As Double, MaxVectorDistance As Double)
-  IntersectionBody() = IntBody
+  IntersectionBody = IntBody
   SetTolerance(MinVectorDistance, MaxVectorDistance)
  End Sub
  Public Sub New(IntBody As IBeam, Res As eBodyContext)
-  IntersectionBody() = IntBody
-  BodyResolution() = Res
+  IntersectionBody = IntBody
+  BodyResolution = Res
  End Sub
  Public WriteOnly Property IntersectionBody() As IBeam
   Set(value As IBeam)
@@ -57,17 +57,17 @@ Public Class IntersectionRay
 
   Dim max As IPoint3d = New DSCGEOMCOMLib.Point3dClass
   Dim min As IPoint3d = New DSCGEOMCOMLib.Point3dClass
+  Dim MaxV As IVector3d = New DSCGEOMCOMLib.Vector3dClass
   Dim MinV As IVector3d = New DSCGEOMCOMLib.Vector3dClass
-  Dim maxV As IVector3d = New DSCGEOMCOMLib.Vector3dClass
+  MaxV.setFrom(RayDirection)
+  MaxV.Multiply(m_Max)
   MinV.setFrom(RayDirection)
-  MinV.Multiply(m_Max)
-  maxV.setFrom(RayDirection)
-  maxV.Multiply(m_Min)
+  MinV.Multiply(m_Min)
   max.setFrom(RayPoint)
-  max.Add(MinV)
+  max.Add(MaxV)
 
   min.setFrom(RayPoint)
-  min.Add(maxV)
+  min.Add(MinV)
 
   Dim line As ILine3d = New DSCGEOMCOMLib.Line3dClass
   line.CreateFromPoints(max, min)
@@ -75,16 +75,16 @@ Public Class IntersectionRay
   Dim m As IAstModeler = m_IntersectionObject.getAstModeler(m_eResolution)
   m_HitPoints = m.intersectWithLine(line)
 
-  HitPointCount = CInt(m_HitPoints.Count)
+  HitPointCount = m_HitPoints.Count
   If HitPointCount > 0 Then
    retVal = True
    ' Hits are ordered by distance from the m_Max end of the segment, not from RayPoint.
-   SortHotPointsBasedOnOrigin(max)
+   SortHitPointsByDistanceTo(max)
 
   End If
   Return retVal
  End Function
- Private Sub SortHotPointsBasedOnOrigin(RefPoint As IPoint3d)
+ Private Sub SortHitPointsByDistanceTo(RefPoint As IPoint3d)
   Dim HitList As New List(Of MyPointInfo)
   Dim p As IPoint3d
   For Each p In m_HitPoints
