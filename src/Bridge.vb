@@ -138,13 +138,13 @@ Public Class Bridge
    Dim newRole As IRole = m_Joint.CreateRole(BridgeCreateName)
    Dim newJointTransfer As IJointTransfer = m_Joint.CreateJointTransfer(BridgeCreateName)
    setJointTransferForBeam(newJointTransfer, eClassType.eClassBeam)
-   Dim cs23d As ICS3d = New DSCGEOMCOMLib.CS3dClass
+   Dim csForBeam As ICS3d = New DSCGEOMCOMLib.CS3dClass
    ' The beam's X axis points from EndPoint toward StartPoint, and its Z axis points along the
    ' roof normal.
-   cs23d.XAxis = StartPoint.Subtract(EndPoint)
-   cs23d.ZAxis = RoofNormal
-   Dim createdStraightBeam As IStraightBeam = m_Joint.CreateStraightBeam(CrSectionClass, CrSectionSize, newRole, StartPoint, EndPoint, cs23d)
-   If createdStraightBeam Is Nothing = False Then
+   csForBeam.XAxis = StartPoint.Subtract(EndPoint)
+   csForBeam.ZAxis = RoofNormal
+   Dim createdStraightBeam As IStraightBeam = m_Joint.CreateStraightBeam(CrSectionClass, CrSectionSize, newRole, StartPoint, EndPoint, csForBeam)
+   If createdStraightBeam IsNot Nothing Then
     createdStraightBeam.Role = "Bridging"
     createdStraightBeam.ItemNumberUsedForNumbering = 1
     createdStraightBeam.ItemNumber = modExtensions.GetCommCode(ComCodeRow)

@@ -75,22 +75,19 @@ Public Class BridgeRowLocation
   ''' </summary>
   Public Sub AddC2CGirtFootBridge(ByVal BridgeGirtFootDistance As Double, ByVal ShorteningPoint As AstSTEELAUTOMATIONLib.IPoint3d, ByVal VectorStPoint As AstSTEELAUTOMATIONLib.IPoint3d, ByVal VectorEdPoint As AstSTEELAUTOMATIONLib.IPoint3d)
     Dim bridge As Bridge = Nothing
-    Dim TopPurlin As AstSTEELAUTOMATIONLib.IStraightBeam
-    TopPurlin = mBridges(0).LowerPurlin
     Dim BridgeStPoint As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3dClass
     BridgeStPoint.setFrom(mBridges(0).StartPoint)
-    Dim CurrentPurlinPlaneNormal As AstSTEELAUTOMATIONLib.IVector3d = New DSCGEOMCOMLib.Vector3dClass
-    CurrentPurlinPlaneNormal = VectorStPoint.Subtract(VectorEdPoint)
+    Dim CurrentPurlinPlaneNormal As AstSTEELAUTOMATIONLib.IVector3d = VectorStPoint.Subtract(VectorEdPoint)
     ' The 10000 only sets a second point so that the line has a direction.
     BridgeStPoint = BridgeStPoint.GetPointInDirection(CurrentPurlinPlaneNormal, 10000)
-    Dim m_LeftLine As AstSTEELAUTOMATIONLib.ILine3d = New DSCGEOMCOMLib.Line3dClass
-    m_LeftLine.CreateFromPoints(mBridges(0).StartPoint, BridgeStPoint)
+    Dim GirtFootLine As AstSTEELAUTOMATIONLib.ILine3d = New DSCGEOMCOMLib.Line3dClass
+    GirtFootLine.CreateFromPoints(mBridges(0).StartPoint, BridgeStPoint)
 
     Dim purlinRefPoint As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3dClass
     purlinRefPoint.Create(0, 0, BridgeGirtFootDistance)
     Dim currentPurlinPlane As AstSTEELAUTOMATIONLib.IPlane = New DSCGEOMCOMLib.planeClass
     currentPurlinPlane.CreateFromPointAndNormal(purlinRefPoint, CurrentPurlinPlaneNormal)
-    If currentPurlinPlane.intersectWithLine(m_LeftLine, BridgeStPoint) = True Then
+    If currentPurlinPlane.intersectWithLine(GirtFootLine, BridgeStPoint) = True Then
       bridge = New Bridge(m_Joint, BridgeStPoint, mBridges(0).StartPoint)
       ' The girt foot bridge's upper end is shortened only when the first bridge has no lower
       ' shortening.
@@ -123,21 +120,18 @@ Public Class BridgeRowLocation
   ''' </summary>
   Public Sub AddF2FGirtFootBridge(ByVal BridgeGirtFootDistance As Double, ByVal GirtFootEndPoint As AstSTEELAUTOMATIONLib.IPoint3d)
     Dim bridge As Bridge = Nothing
-    Dim TopPurlin As AstSTEELAUTOMATIONLib.IStraightBeam
-    TopPurlin = mBridges(0).LowerPurlin
     Dim BridgeStPoint As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3dClass
     BridgeStPoint.setFrom(mBridges(0).StartPoint)
-    Dim CurrentPurlinPlaneNormal As AstSTEELAUTOMATIONLib.IVector3d = New DSCGEOMCOMLib.Vector3dClass
-    CurrentPurlinPlaneNormal = mBridges(0).StartPoint.Subtract(GirtFootEndPoint)
+    Dim CurrentPurlinPlaneNormal As AstSTEELAUTOMATIONLib.IVector3d = mBridges(0).StartPoint.Subtract(GirtFootEndPoint)
     BridgeStPoint = BridgeStPoint.GetPointInDirection(CurrentPurlinPlaneNormal, 10000)
-    Dim m_LeftLine As AstSTEELAUTOMATIONLib.ILine3d = New DSCGEOMCOMLib.Line3dClass
-    m_LeftLine.CreateFromPoints(mBridges(0).StartPoint, BridgeStPoint)
+    Dim GirtFootLine As AstSTEELAUTOMATIONLib.ILine3d = New DSCGEOMCOMLib.Line3dClass
+    GirtFootLine.CreateFromPoints(mBridges(0).StartPoint, BridgeStPoint)
 
     Dim purlinRefPoint As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3dClass
     purlinRefPoint.Create(0, 0, BridgeGirtFootDistance)
     Dim currentPurlinPlane As AstSTEELAUTOMATIONLib.IPlane = New DSCGEOMCOMLib.planeClass
     currentPurlinPlane.CreateFromPointAndNormal(purlinRefPoint, CurrentPurlinPlaneNormal)
-    If currentPurlinPlane.intersectWithLine(m_LeftLine, BridgeStPoint) = True Then
+    If currentPurlinPlane.intersectWithLine(GirtFootLine, BridgeStPoint) = True Then
       bridge = New Bridge(m_Joint, BridgeStPoint, GirtFootEndPoint)
 
       Dim OldBridgeCreateName As String = mBridges(0).BridgeCreateName

@@ -7,8 +7,8 @@ Public Class CreateBridgeUtil
 
 #Region "Declarations"
   Private m_Joint As AstSTEELAUTOMATIONLib.Joint
-  Private m_LeftBeam As ASTSTEELAUTOMATIONLib.IStraightBeam
-  Private m_RightBeam As ASTSTEELAUTOMATIONLib.IStraightBeam
+  Private m_LeftBeam As AstSTEELAUTOMATIONLib.IStraightBeam
+  Private m_RightBeam As AstSTEELAUTOMATIONLib.IStraightBeam
   Private m_LeftPoint As AstSTEELAUTOMATIONLib.IPoint3d
   Private m_RightPoint As AstSTEELAUTOMATIONLib.IPoint3d
   Private m_sNameingFilter As String = ""
@@ -154,16 +154,15 @@ Public Class CreateBridgeUtil
     Dim EndPurlinPoint As AstSTEELAUTOMATIONLib.IPoint3d = Nothing
     Dim CurrNormal As AstSTEELAUTOMATIONLib.IVector3d = Nothing
     Dim vect As AstSTEELAUTOMATIONLib.IVector3d
-    Dim CurrLine As ASTSTEELAUTOMATIONLib.ILine3d
-    Dim UseLowerPurlin As Boolean = True
-    Dim leftExt As AstSTEELAUTOMATIONLib.IStraightBeam
-    Dim rightExt As AstSTEELAUTOMATIONLib.IStraightBeam
+    Dim CurrLine As AstSTEELAUTOMATIONLib.ILine3d
+    Dim firstPurlin As AstSTEELAUTOMATIONLib.IStraightBeam
+    Dim lastPurlin As AstSTEELAUTOMATIONLib.IStraightBeam
     ' The first and last purlins are the outer purlins. At least one purlin is required, and the
     ' list order decides which purlin is which.
-    leftExt = DirectCast(m_Purlins.Item(0), ASTSTEELAUTOMATIONLib.IStraightBeam)
-    rightExt = DirectCast(m_Purlins.Item(m_Purlins.Count - 1), AstSTEELAUTOMATIONLib.IStraightBeam)
+    firstPurlin = DirectCast(m_Purlins.Item(0), AstSTEELAUTOMATIONLib.IStraightBeam)
+    lastPurlin = DirectCast(m_Purlins.Item(m_Purlins.Count - 1), AstSTEELAUTOMATIONLib.IStraightBeam)
     Dim RoofNormal As AstSTEELAUTOMATIONLib.IVector3d = New DSCGEOMCOMLib.Vector3dClass
-    RoofNormal.setFrom(leftExt.getSysCSStart.ZAxis)
+    RoofNormal.setFrom(firstPurlin.getSysCSStart.ZAxis)
 
     ' Each vector lies in the roof plane, square to its beam's axis, so the plane built on it
     ' stands across the purlins along that beam.
@@ -176,19 +175,17 @@ Public Class CreateBridgeUtil
     LeftPlane.CreateFromPointAndNormal(m_LeftBeam.StartPoint.GetPointInDirection(LeftVector, m_dLeftOffset), LeftVector)
     Dim RightPlane As AstSTEELAUTOMATIONLib.IPlane = New DSCGEOMCOMLib.planeClass
     RightPlane.CreateFromPointAndNormal(m_RightBeam.StartPoint.GetPointInDirection(rightVector, m_dRightOffset), rightVector)
-    m_dMaxPurlinDistance = leftExt.CenterPoint.DistanceTo(rightExt.CenterPoint)
+    m_dMaxPurlinDistance = firstPurlin.CenterPoint.DistanceTo(lastPurlin.CenterPoint)
     ' FromLow picks which outer purlin gives the line on which the roof length is measured.
     If FromLow = True Then
-      StartPurlinPoint = leftExt.StartPoint
-      EndPurlinPoint = leftExt.EndPoint
-      CurrNormal = leftExt.cs.ZAxis
+      StartPurlinPoint = firstPurlin.StartPoint
+      EndPurlinPoint = firstPurlin.EndPoint
+      CurrNormal = firstPurlin.cs.ZAxis
     Else
-      StartPurlinPoint = rightExt.StartPoint
-      EndPurlinPoint = rightExt.EndPoint
-      CurrNormal = rightExt.cs.ZAxis
+      StartPurlinPoint = lastPurlin.StartPoint
+      EndPurlinPoint = lastPurlin.EndPoint
+      CurrNormal = lastPurlin.cs.ZAxis
     End If
-    vect = New DSCGEOMCOMLib.Vector3dClass
-    vect = EndPurlinPoint.Subtract(StartPurlinPoint)
     CurrLine = New DSCGEOMCOMLib.Line3dClass
     CurrLine.CreateFromPoints(StartPurlinPoint, EndPurlinPoint)
     ' If either plane misses the purlin line, no row and no bridge is created, and nothing is
@@ -245,14 +242,14 @@ Public Class CreateBridgeUtil
         For Each Purlin As AstSTEELAUTOMATIONLib.IStraightBeam In m_Purlins
           Dim PurlinRefAxis As AstSTEELAUTOMATIONLib.IVector3d = New DSCGEOMCOMLib.Vector3dClass
           Dim currentPurlinPlane As AstSTEELAUTOMATIONLib.IPlane = New DSCGEOMCOMLib.planeClass
-          currentPurlinPlane.CreateFromPointAndNormal(Purlin.BeamRefAxis(ASTSTEELAUTOMATIONLib.eProfRefAxis.profCenterOfGravity, PurlinRefAxis), RoofCrossVect)
+          currentPurlinPlane.CreateFromPointAndNormal(Purlin.BeamRefAxis(AstSTEELAUTOMATIONLib.eProfRefAxis.profCenterOfGravity, PurlinRefAxis), RoofCrossVect)
           ' The same row point is projected onto each purlin in turn. Both planes pass through the
           ' purlin's centre-of-gravity axis and their normals are perpendicular, so after both
           ' projections the point lies on that axis at the row position.
           BridgeRowModeLocation.orthoProject(currentPurlinPlane)
 
           Dim currRowNormalPlane As AstSTEELAUTOMATIONLib.IPlane = New DSCGEOMCOMLib.planeClass
-          currRowNormalPlane.CreateFromPointAndNormal(Purlin.BeamRefAxis(ASTSTEELAUTOMATIONLib.eProfRefAxis.profCenterOfGravity, PurlinRefAxis), CurrNormal)
+          currRowNormalPlane.CreateFromPointAndNormal(Purlin.BeamRefAxis(AstSTEELAUTOMATIONLib.eProfRefAxis.profCenterOfGravity, PurlinRefAxis), CurrNormal)
           BridgeRowModeLocation.orthoProject(currRowNormalPlane)
 
           Dim BridgeConnectionPoints As AstSTEELAUTOMATIONLib.IPoint3dArray = New DSCGEOMCOMLib.Point3dArrayClass
@@ -295,13 +292,12 @@ Public Class CreateBridgeUtil
 
                     ' The second hit of the body re-intersection becomes the bridge point, while
                     ' the first face hit of the original ray is kept in StartPointMod.
-                    If (iRayObj.ReIntersectAs(ASTSTEELAUTOMATIONLib.eBodyContext.nsBody, 0)) Then
-                      Dim HittsList As AstSTEELAUTOMATIONLib.IPoint3dArray = New DSCGEOMCOMLib.Point3dArrayClass
-                      HittsList = iRayObj.GetHitPointArray
+                    If (iRayObj.ReIntersectAs(AstSTEELAUTOMATIONLib.eBodyContext.nsBody, 0)) Then
+                      Dim HitsList As AstSTEELAUTOMATIONLib.IPoint3dArray = iRayObj.GetHitPointArray
                       'Add C2C Connection Point from Ray Center
-                      bridgeRow.AddC2CBridgePoint(HittsList(1), Purlin, StartPointMod, Not Purlin.getSysCSStart.YAxis.IsCodirectionalWithTol(RoofCrossVect, 0.0001), Purlin.getSysCSStart.YAxis.IsCodirectionalWithTol(RoofCrossVect, 0.00001))
+                      bridgeRow.AddC2CBridgePoint(HitsList(1), Purlin, StartPointMod, Not Purlin.getSysCSStart.YAxis.IsCodirectionalWithTol(RoofCrossVect, 0.0001), Purlin.getSysCSStart.YAxis.IsCodirectionalWithTol(RoofCrossVect, 0.00001))
                       If m_bIncGirtFoot = True AndAlso bridgeRow.CurrentBridgeCount = 1 Then
-                        bridgeRow.AddC2CGirtFootBridge(m_dGirtFootZLevel, StartPointMod, StartPointMod, HittsList(1))
+                        bridgeRow.AddC2CGirtFootBridge(m_dGirtFootZLevel, StartPointMod, StartPointMod, HitsList(1))
                       End If
                     End If
                 End Select
@@ -344,20 +340,19 @@ Public Class CreateBridgeUtil
                     Dim StartPointMod As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3dClass
                     StartPointMod.setFrom(BridgeConnectionPoints(0))
 
-                    If (iRayObj.ReIntersectAs(ASTSTEELAUTOMATIONLib.eBodyContext.nsBody, 0)) Then
-                      Dim HittsList As AstSTEELAUTOMATIONLib.IPoint3dArray = New DSCGEOMCOMLib.Point3dArrayClass
-                      HittsList = iRayObj.GetHitPointArray
+                    If (iRayObj.ReIntersectAs(AstSTEELAUTOMATIONLib.eBodyContext.nsBody, 0)) Then
+                      Dim HitsList As AstSTEELAUTOMATIONLib.IPoint3dArray = iRayObj.GetHitPointArray
                       If Purlin.getSysCSStart.YAxis.IsCodirectionalWithTol(RoofCrossVect, 0.0001) Then
                         'Add F2F Connection Starting at Web of C C A Section C Purlin
-                        bridgeRow.AddF2FBridgePoint(HittsList(1), StartPointMod, Purlin)
+                        bridgeRow.AddF2FBridgePoint(HitsList(1), StartPointMod, Purlin)
                         If m_bIncGirtFoot = True AndAlso bridgeRow.CurrentBridgeCount = 1 Then
                           bridgeRow.AddF2FGirtFootBridge(m_dGirtFootZLevel, StartPointMod)
                         End If
                       Else
                         'Add F2F Connection Point to Web of C C A Section C Purlin
-                        bridgeRow.AddF2FBridgePoint(StartPointMod, HittsList(1), Purlin)
+                        bridgeRow.AddF2FBridgePoint(StartPointMod, HitsList(1), Purlin)
                         If m_bIncGirtFoot = True AndAlso bridgeRow.CurrentBridgeCount = 1 Then
-                          bridgeRow.AddF2FGirtFootBridge(m_dGirtFootZLevel, HittsList(1))
+                          bridgeRow.AddF2FGirtFootBridge(m_dGirtFootZLevel, HitsList(1))
                         End If
                       End If
 

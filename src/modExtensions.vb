@@ -11,7 +11,7 @@ Module modExtensions
     End Function
 
     <Runtime.CompilerServices.Extension()>
-    Public Function GetClosestPointTp(SearchPoints As AstSTEELAUTOMATIONLib.IPoint3dArray, TestPoint As AstSTEELAUTOMATIONLib.IPoint3d) As AstSTEELAUTOMATIONLib.IPoint3d
+    Public Function GetClosestPointTo(SearchPoints As AstSTEELAUTOMATIONLib.IPoint3dArray, TestPoint As AstSTEELAUTOMATIONLib.IPoint3d) As AstSTEELAUTOMATIONLib.IPoint3d
         Dim ClosestPoint As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3d
         ' Points this far away or farther are never chosen. An empty array, or one with only such
         ' points, returns the new default point. Ties keep the first point found.
@@ -30,9 +30,9 @@ Module modExtensions
     Public Function AddEmptyRow(CurrentTable As DataTable, InsertValue As String) As DataRow
 
         ' NewRow does not add the row to the table; the caller must add it.
-        Dim RowCount As DataRow = CurrentTable.NewRow
-        RowCount(0) = InsertValue
-        Return RowCount
+        Dim EmptyRow As DataRow = CurrentTable.NewRow
+        EmptyRow(0) = InsertValue
+        Return EmptyRow
 
     End Function
 
