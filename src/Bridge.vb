@@ -104,9 +104,9 @@ Public Class Bridge
   Dim slotLength As Double
   Dim holeDiam As Double
   ' Passed by reference to the rules lookup, which may overwrite this starting value.
-  Dim rowAOffset As Integer = -1
+  Dim shapeAlignment As Integer = -1
 
-  Dim HoleRulesFound As Boolean = modCommon.GetValuesForHolesFromRules(mLowerPurlinBeam, holeDiam, slotLength, pitchA, leadingGaugeA, holesInRowA, holesAcross, rowAOffset, UseAlternativeSpace)
+  Dim HoleRulesFound As Boolean = modCommon.GetValuesForHolesFromRules(mLowerPurlinBeam, holeDiam, slotLength, pitchA, leadingGaugeA, holesInRowA, holesAcross, shapeAlignment, UseAlternativeSpace)
 
   If HoleRulesFound Then
    Dim createdHoles As Hole

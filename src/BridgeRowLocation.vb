@@ -77,17 +77,17 @@ Public Class BridgeRowLocation
     Dim bridge As Bridge = Nothing
     Dim BridgeStPoint As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3dClass
     BridgeStPoint.setFrom(mBridges(0).StartPoint)
-    Dim CurrentPurlinPlaneNormal As AstSTEELAUTOMATIONLib.IVector3d = VectorStPoint.Subtract(VectorEdPoint)
+    Dim GirtFootDirection As AstSTEELAUTOMATIONLib.IVector3d = VectorStPoint.Subtract(VectorEdPoint)
     ' The 10000 only sets a second point so that the line has a direction.
-    BridgeStPoint = BridgeStPoint.GetPointInDirection(CurrentPurlinPlaneNormal, 10000)
+    BridgeStPoint = BridgeStPoint.GetPointInDirection(GirtFootDirection, 10000)
     Dim GirtFootLine As AstSTEELAUTOMATIONLib.ILine3d = New DSCGEOMCOMLib.Line3dClass
     GirtFootLine.CreateFromPoints(mBridges(0).StartPoint, BridgeStPoint)
 
-    Dim purlinRefPoint As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3dClass
-    purlinRefPoint.Create(0, 0, BridgeGirtFootDistance)
-    Dim currentPurlinPlane As AstSTEELAUTOMATIONLib.IPlane = New DSCGEOMCOMLib.planeClass
-    currentPurlinPlane.CreateFromPointAndNormal(purlinRefPoint, CurrentPurlinPlaneNormal)
-    If currentPurlinPlane.intersectWithLine(GirtFootLine, BridgeStPoint) = True Then
+    Dim GirtFootLevelPoint As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3dClass
+    GirtFootLevelPoint.Create(0, 0, BridgeGirtFootDistance)
+    Dim GirtFootPlane As AstSTEELAUTOMATIONLib.IPlane = New DSCGEOMCOMLib.planeClass
+    GirtFootPlane.CreateFromPointAndNormal(GirtFootLevelPoint, GirtFootDirection)
+    If GirtFootPlane.intersectWithLine(GirtFootLine, BridgeStPoint) = True Then
       bridge = New Bridge(m_Joint, BridgeStPoint, mBridges(0).StartPoint)
       ' The girt foot bridge's upper end is shortened only when the first bridge has no lower
       ' shortening.
@@ -122,16 +122,16 @@ Public Class BridgeRowLocation
     Dim bridge As Bridge = Nothing
     Dim BridgeStPoint As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3dClass
     BridgeStPoint.setFrom(mBridges(0).StartPoint)
-    Dim CurrentPurlinPlaneNormal As AstSTEELAUTOMATIONLib.IVector3d = mBridges(0).StartPoint.Subtract(GirtFootEndPoint)
-    BridgeStPoint = BridgeStPoint.GetPointInDirection(CurrentPurlinPlaneNormal, 10000)
+    Dim GirtFootDirection As AstSTEELAUTOMATIONLib.IVector3d = mBridges(0).StartPoint.Subtract(GirtFootEndPoint)
+    BridgeStPoint = BridgeStPoint.GetPointInDirection(GirtFootDirection, 10000)
     Dim GirtFootLine As AstSTEELAUTOMATIONLib.ILine3d = New DSCGEOMCOMLib.Line3dClass
     GirtFootLine.CreateFromPoints(mBridges(0).StartPoint, BridgeStPoint)
 
-    Dim purlinRefPoint As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3dClass
-    purlinRefPoint.Create(0, 0, BridgeGirtFootDistance)
-    Dim currentPurlinPlane As AstSTEELAUTOMATIONLib.IPlane = New DSCGEOMCOMLib.planeClass
-    currentPurlinPlane.CreateFromPointAndNormal(purlinRefPoint, CurrentPurlinPlaneNormal)
-    If currentPurlinPlane.intersectWithLine(GirtFootLine, BridgeStPoint) = True Then
+    Dim GirtFootLevelPoint As AstSTEELAUTOMATIONLib.IPoint3d = New DSCGEOMCOMLib.Point3dClass
+    GirtFootLevelPoint.Create(0, 0, BridgeGirtFootDistance)
+    Dim GirtFootPlane As AstSTEELAUTOMATIONLib.IPlane = New DSCGEOMCOMLib.planeClass
+    GirtFootPlane.CreateFromPointAndNormal(GirtFootLevelPoint, GirtFootDirection)
+    If GirtFootPlane.intersectWithLine(GirtFootLine, BridgeStPoint) = True Then
       bridge = New Bridge(m_Joint, BridgeStPoint, GirtFootEndPoint)
 
       Dim OldBridgeCreateName As String = mBridges(0).BridgeCreateName

@@ -355,7 +355,7 @@ Module modCommon
         Dim PurlinAlignmentType As Integer = -1
         ' Only the alignment output is used and the hole values are discarded. Nothing passed as
         ' UseAlternative arrives as False.
-        GetValuesForHolesFromRules(CurrentPurlin, Dx, Dy, Dm, DmL, Nx, Ny, PurlinAlignmentType, Nothing)
+        GetValuesForHolesFromRules(CurrentPurlin, Dm, DmL, Dx, Dy, Nx, Ny, PurlinAlignmentType, Nothing)
 
         Return PurlinAlignmentType
     End Function
